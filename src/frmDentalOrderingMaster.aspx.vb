@@ -81,6 +81,7 @@ Partial Class EMR_DentalOrderingMaster
                         dr("ProDesc") = CType(.Items(i).FindControl("hdnProDesc"), HtmlInputHidden).Value
                         dr("ProCode") = CType(.Items(i).FindControl("hdnPdCode"), HtmlInputHidden).Value
                         dr("Cancelled") = CType(.Items(i).FindControl("hdnCancelled"), HtmlInputHidden).Value
+                        RecordId = CInt(dr("Slno"))
                         dt.Rows.Add(dr)
                     Next
                 End With
@@ -139,6 +140,7 @@ Partial Class EMR_DentalOrderingMaster
                         dr = dt.NewRow
                         slno = slno + 1
                         dr("Slno") = slno
+                        dr("ItemSlno") = CType(.Items(j).FindControl("hdnItemId"), HtmlInputHidden).Value
                         dr("ProDesc") = CType(.Items(j).FindControl("hdnProDesc"), HtmlInputHidden).Value
                         dr("ProCode") = CType(.Items(j).FindControl("hdnPdCode"), HtmlInputHidden).Value
                         dr("Cancelled") = CType(.Items(j).FindControl("hdnCancelled"), HtmlInputHidden).Value
@@ -370,7 +372,7 @@ Partial Class EMR_DentalOrderingMaster
                             genfun.RunScript(Me, "$('#hdnDentCatCode').val(" + Web.HttpUtility.JavaScriptStringEncode(dic, True) + ");", False)
                             genfun.RunScript(Me, "$('#txtCatAlias').val(" + Web.HttpUtility.JavaScriptStringEncode(catalias, True) + ");", False)
                             genfun.RunScript(Me, "$('#optCatStatus').val(" + Web.HttpUtility.JavaScriptStringEncode(status, True) + ");", False)
-                            genfun.RunScript(Me, "$('option:selected', 'select[name='optCatStatus']').removeAttr('selected');", False)
+                            genfun.RunScript(Me, "$('option:selected', 'select[name=optCatStatus]').removeAttr('selected');", False)
                             genfun.RunScript(Me, "$('#optCatStatus').find('option[value=" + Web.HttpUtility.JavaScriptStringEncode(status) + "]').attr('selected','selected');", False)
                             genfun.RunScript(Me, "InsertDentalCategory('" + Web.HttpUtility.JavaScriptStringEncode(catdesc) + "','" + Web.HttpUtility.JavaScriptStringEncode(catalias) + "','" + Web.HttpUtility.JavaScriptStringEncode(dic) + "');", False)
                             ' Edit mode is set only for the first matching row, and the loop stops
