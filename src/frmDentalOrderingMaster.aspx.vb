@@ -93,7 +93,7 @@ Partial Class EMR_DentalOrderingMaster
                 If dt.Select("ItemSlno='" & CType(ctrl1.FindControl("hidFootItemId"), HtmlInputHidden).Value & "'").Count <> 0 Then
                     dr = dt.Select("ItemSlno='" & CType(ctrl1.FindControl("hidFootItemId"), HtmlInputHidden).Value & "'").FirstOrDefault
 
-                ElseIf dt.Select("ProDesc='" & CType(ctrl1.FindControl("txtProDesc"), HtmlInputText).Value & "'").Count = 0 AndAlso dt.Select("ProCode='" & CType(ctrl1.FindControl("hidFootPdCode"), HtmlInputHidden).Value & "'").Count = 0 Then
+                ElseIf dt.Select("ProDesc='" & CType(ctrl1.FindControl("txtProDesc"), HtmlInputText).Value.Replace("'", "''") & "'").Count = 0 AndAlso dt.Select("ProCode='" & CType(ctrl1.FindControl("hidFootPdCode"), HtmlInputHidden).Value & "'").Count = 0 Then
                     dr = dt.NewRow       'the add page data
                     slno = slno + 1
                     dr("Slno") = slno
@@ -252,7 +252,6 @@ Partial Class EMR_DentalOrderingMaster
                 Next
             End With
             IsSaved = _DentalOrderingBLL.InsertDentalCategoryList(_DentalCategoryDto, _DentalCategoryItem, hdnMode.Value)
-            IsSaved = True
             If IsSaved Then
                 _genFun.RunScript(Me, "ShowError('Info','Data Saved')", False)
                 _genFun.RunScript(Me, "ClearVal();", False)
@@ -265,6 +264,7 @@ Partial Class EMR_DentalOrderingMaster
             End If
         Catch ex As Exception
             _genFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & Web.HttpContext.Current.Request.RawUrl, ex, "", "")
+            _genFun.RunScript(Me, "ShowError('Error','Error While Saving')", False)
         End Try
     End Function
 
@@ -286,8 +286,9 @@ Partial Class EMR_DentalOrderingMaster
     End Sub
 
     Protected Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
-        SaveDentalCategory()
-        Clear()
+        If SaveDentalCategory() Then
+            Clear()
+        End If
     End Sub
 
 #Region "for edit"

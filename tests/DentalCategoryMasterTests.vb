@@ -41,6 +41,10 @@ Public Class DentalCategoryMasterTests
         visitor.AddProcedure("Dental floss", "")
         Assert.Contains("Please enter a valid procedure", visitor.Html)
         Assert.Equal({"Tooth extraction"}, visitor.Procedures())
+        ' A description with an apostrophe is added once, and then found as a duplicate.
+        visitor.AddProcedure("Child's check-up", "DP07")
+        visitor.AddProcedure("Child's check-up", "DP08")
+        Assert.Contains("Procedure already added", visitor.Html)
     End Sub
 
     <Fact>
@@ -124,14 +128,22 @@ Public Class DentalCategoryMasterTests
         Dim visitor As New PageVisitor()
         visitor.SaveCategory("", "MIS", "Y", "Tooth extraction")
         Assert.Contains("Please enter a category description", visitor.Html)
-        visitor.SaveCategory("Missing", "", "Y", "Tooth extraction")
+        ' A refused save keeps what was entered.
+        visitor.Press("btnSave", "txtDentalDesc", "Missing", "txtCatAlias", "")
         Assert.Contains("Please enter category alias", visitor.Html)
+        Assert.Equal("Missing", visitor.Field("txtDentalDesc"))
+        Assert.Equal({"Tooth extraction"}, visitor.Procedures())
+        visitor.Press(visitor.InRow("Tooth extraction", "BtnCancel"))
+        visitor.Press("btnSave", "txtCatAlias", "MIS")
+        Assert.Contains("Please select a procedure", visitor.Html)
+        visitor.Press("btnNew")
         visitor.SaveCategory("Missing", "MIS", "Y")
         Assert.Contains("Please select a procedure", visitor.Html)
-        visitor.AddProcedure("Tooth extraction", "DP02")
-        visitor.Press(visitor.InRow("Tooth extraction", "BtnCancel"))
-        visitor.Press("btnSave", "txtDentalDesc", "Missing", "txtCatAlias", "MIS")
-        Assert.Contains("Please select a procedure", visitor.Html)
+        ' A save that fails in the database (a procedure no longer in the master) is reported.
+        visitor.AddProcedure("Retired procedure", "DP99")
+        visitor.Press("btnSave")
+        Assert.Contains("Error While Saving", visitor.Html)
+        Assert.Equal("Missing", visitor.Field("txtDentalDesc"))
         visitor.Press("btnView")
         Assert.DoesNotContain(">Missing<", visitor.Html)
     End Sub
