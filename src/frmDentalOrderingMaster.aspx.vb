@@ -39,9 +39,6 @@ Partial Class EMR_DentalOrderingMaster
 
     Protected Sub RptrDentalProcEntry_ItemCommand(source As Object, e As System.Web.UI.WebControls.RepeaterCommandEventArgs) Handles RptrDentalProcEntry.ItemCommand
         Dim dt As New DataTable
-        Dim _DentalOrderingBLL As New DentalOrderingBLL()
-        Dim _DentalOrderingDto As New DentalOrderingDto
-        Dim _DentalCategoryItem As New DentalCategoryItem()
         Dim dr As DataRow
         Dim slno As Integer = 0
         Dim j As Integer
@@ -323,7 +320,6 @@ Partial Class EMR_DentalOrderingMaster
     Protected Sub btnView_ServerClick(sender As Object, e As EventArgs) Handles btnView.ServerClick
         Dim _DentalOrderingBLL As New DentalOrderingBLL()
         Dim dt As New DataTable
-        Dim genfun As New GenFunction
         ' Opening the list first clears the form, which discards unsaved entry and resets the
         ' mode.
         Clear()
@@ -344,9 +340,6 @@ Partial Class EMR_DentalOrderingMaster
 
     Protected Sub rptView_ItemCommand(source As Object, e As System.Web.UI.WebControls.RepeaterCommandEventArgs) Handles rptView.ItemCommand
         Dim dt As New DataTable
-        Dim _DentalOrderingDto As New DentalOrderingDto
-        Dim _DentalOrderingBLL As New DentalOrderingBLL()
-        Dim RecordId As Integer = 0
         Dim j As Integer
         Dim genfun As New GenFunction()
         Dim dic, catdesc, catalias, status As String

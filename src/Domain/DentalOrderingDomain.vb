@@ -1,11 +1,5 @@
 Namespace Cylaza.Mediware.CAS.Domain
     ''' <summary>
-    ''' Dental ordering data. The category master page creates one but sets no member of it.
-    ''' </summary>
-    Public Class DentalOrderingDto
-    End Class
-
-    ''' <summary>
     ''' A dental procedure category as the master page saves it.
     ''' </summary>
     Public Class DentalCategoryDto
