@@ -63,7 +63,6 @@ Partial Class EMR_DentalOrderingMaster
                     CType(ctrl.FindControl("txtProDesc"), HtmlInputText).Focus()
                     Exit Sub
                 End If
-                ctrl = Nothing
 
                 With RptrDentalProcEntry
                     dt.Clear()
@@ -83,42 +82,40 @@ Partial Class EMR_DentalOrderingMaster
                     Next
                 End With
 
-                Dim ctrl1 As Control = RptrDentalProcEntry.Controls(RptrDentalProcEntry.Controls.Count - 1).Controls(0)
                 ' There are three outcomes. A footer item id matching an existing row reuses that
                 ' row and overwrites it in place. A description and code both new create a row.
                 ' Anything else is rejected as a duplicate.
-                If dt.Select("ItemSlno='" & CType(ctrl1.FindControl("hidFootItemId"), HtmlInputHidden).Value & "'").Count <> 0 Then
-                    dr = dt.Select("ItemSlno='" & CType(ctrl1.FindControl("hidFootItemId"), HtmlInputHidden).Value & "'").FirstOrDefault
+                If dt.Select("ItemSlno='" & CType(ctrl.FindControl("hidFootItemId"), HtmlInputHidden).Value & "'").Count <> 0 Then
+                    dr = dt.Select("ItemSlno='" & CType(ctrl.FindControl("hidFootItemId"), HtmlInputHidden).Value & "'").FirstOrDefault
 
-                ElseIf dt.Select("ProDesc='" & CType(ctrl1.FindControl("txtProDesc"), HtmlInputText).Value.Replace("'", "''") & "'").Count = 0 AndAlso dt.Select("ProCode='" & CType(ctrl1.FindControl("hidFootPdCode"), HtmlInputHidden).Value & "'").Count = 0 Then
+                ElseIf dt.Select("ProDesc='" & CType(ctrl.FindControl("txtProDesc"), HtmlInputText).Value.Replace("'", "''") & "'").Count = 0 AndAlso dt.Select("ProCode='" & CType(ctrl.FindControl("hidFootPdCode"), HtmlInputHidden).Value & "'").Count = 0 Then
                     dr = dt.NewRow       'the add page data
                     slno = slno + 1
                     dr("Slno") = slno
                     dr("ItemSlno") = RecordId + 1
                 Else
                     _genFun.RunScript(Me, "ShowError('Warning','Procedure already added');", False)
-                    CType(ctrl1.FindControl("txtProDesc"), HtmlInputText).Focus()
+                    CType(ctrl.FindControl("txtProDesc"), HtmlInputText).Focus()
                     Exit Sub
                 End If
 
                 ' A description without a procedure code is rejected. No row has been changed yet
                 ' at this point.
-                If CType(ctrl1.FindControl("hidFootPdCode"), HtmlInputHidden).Value = "" Then
+                If CType(ctrl.FindControl("hidFootPdCode"), HtmlInputHidden).Value = "" Then
                     _genFun.RunScript(Me, "ShowError('Warning','Please enter a valid procedure');", False)
-                    CType(ctrl1.FindControl("txtProDesc"), HtmlInputText).Focus()
+                    CType(ctrl.FindControl("txtProDesc"), HtmlInputText).Focus()
                     Exit Sub
                 End If
 
-                dr("ProDesc") = CType(ctrl1.FindControl("txtProDesc"), HtmlInputText).Value
-                dr("ProCode") = CType(ctrl1.FindControl("hidFootPdCode"), HtmlInputHidden).Value
+                dr("ProDesc") = CType(ctrl.FindControl("txtProDesc"), HtmlInputText).Value
+                dr("ProCode") = CType(ctrl.FindControl("hidFootPdCode"), HtmlInputHidden).Value
                 dr("Cancelled") = "0"
                 ' A reused row is already in the table, so only a row whose code is not present
                 ' yet gets added.
-                If dt.Select("ProCode='" & CType(ctrl1.FindControl("hidFootPdCode"), HtmlInputHidden).Value & "'").Count = 0 Then
+                If dt.Select("ProCode='" & CType(ctrl.FindControl("hidFootPdCode"), HtmlInputHidden).Value & "'").Count = 0 Then
                     dt.Rows.Add(dr)
                 End If
 
-                ctrl1 = Nothing
                 dt.AcceptChanges()
                 RptrDentalProcEntry.DataSource = dt
                 RptrDentalProcEntry.DataBind()
