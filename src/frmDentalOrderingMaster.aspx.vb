@@ -206,17 +206,17 @@ Partial Class EMR_DentalOrderingMaster
             Else
                 ' Items also holds the hidden cancelled rows, so a nonzero count is not enough. At
                 ' least one row must not be marked "C".
-                Dim X As Integer = 0
+                Dim hasActiveRow As Integer = 0
                 With RptrDentalProcEntry
                     For i = 0 To RptrDentalProcEntry.Items.Count - 1
                         If (CType(.Items(i).FindControl("hdnCancelled"), HtmlInputHidden).Value <> "C") Then
-                            X = 1
+                            hasActiveRow = 1
                             Exit For
 
                         End If
                     Next
                 End With
-                If (X = 0) Then
+                If (hasActiveRow = 0) Then
                     _genFun.RunScript(Me, "ShowError('Warning','Please select a procedure');", False)
                     CType(RptrDentalProcEntry.Controls(RptrDentalProcEntry.Controls.Count - 1).Controls(0).FindControl("txtProDesc"), HtmlInputText).Focus()
                     Return False
@@ -339,7 +339,7 @@ Partial Class EMR_DentalOrderingMaster
         Dim dt As New DataTable
         Dim j As Integer
         Dim genfun As New GenFunction()
-        Dim dic, catdesc, catalias, status As String
+        Dim catcode, catdesc, catalias, status As String
         Select Case e.CommandName
             Case "EditRow"
 
@@ -352,20 +352,20 @@ Partial Class EMR_DentalOrderingMaster
                         ' HdnToothName supplies the description and HdnToothNo the alias.
                         If e.CommandArgument = CType(.Items(j).FindControl("hdnPdCOde"), HtmlInputHidden).Value Then
                             catdesc = CType(rptView.Items(j).FindControl("HdnToothName"), HtmlInputHidden).Value
-                            dic = CType(rptView.Items(j).FindControl("hdnPdCOde"), HtmlInputHidden).Value
+                            catcode = CType(rptView.Items(j).FindControl("hdnPdCOde"), HtmlInputHidden).Value
                             catalias = CType(rptView.Items(j).FindControl("HdnToothNo"), HtmlInputHidden).Value
                             status = CType(rptView.Items(j).FindControl("HdnStatus"), HtmlInputHidden).Value
-                            hdnDentCatCode.Value = dic
+                            hdnDentCatCode.Value = catcode
 
                             ' Calls with the True argument add their own double quotes. The others
                             ' are wrapped in single quotes here.
                             genfun.RunScript(Me, "$('#txtDentalDesc').val('" + Web.HttpUtility.JavaScriptStringEncode(catdesc) + "');", False)
-                            genfun.RunScript(Me, "$('#hdnDentCatCode').val(" + Web.HttpUtility.JavaScriptStringEncode(dic, True) + ");", False)
+                            genfun.RunScript(Me, "$('#hdnDentCatCode').val(" + Web.HttpUtility.JavaScriptStringEncode(catcode, True) + ");", False)
                             genfun.RunScript(Me, "$('#txtCatAlias').val(" + Web.HttpUtility.JavaScriptStringEncode(catalias, True) + ");", False)
                             genfun.RunScript(Me, "$('#optCatStatus').val(" + Web.HttpUtility.JavaScriptStringEncode(status, True) + ");", False)
                             genfun.RunScript(Me, "$('option:selected', 'select[name=optCatStatus]').removeAttr('selected');", False)
                             genfun.RunScript(Me, "$('#optCatStatus').find('option[value=" + Web.HttpUtility.JavaScriptStringEncode(status) + "]').attr('selected','selected');", False)
-                            genfun.RunScript(Me, "InsertDentalCategory('" + Web.HttpUtility.JavaScriptStringEncode(catdesc) + "','" + Web.HttpUtility.JavaScriptStringEncode(catalias) + "','" + Web.HttpUtility.JavaScriptStringEncode(dic) + "');", False)
+                            genfun.RunScript(Me, "InsertDentalCategory('" + Web.HttpUtility.JavaScriptStringEncode(catdesc) + "','" + Web.HttpUtility.JavaScriptStringEncode(catalias) + "','" + Web.HttpUtility.JavaScriptStringEncode(catcode) + "');", False)
                             ' Edit mode is set only for the first matching row, and the loop stops
                             ' there.
                             hdnMode.Value = "E"
