@@ -288,7 +288,7 @@ Partial Class EMR_DentalOrderingMaster
 #Region "for edit"
     Private Sub LoadCategorywiseProcedures()
         Dim _DentalOrderingBLL As New DentalOrderingBLL()
-        Dim dt As New DataTable
+        Dim dt As DataTable
         Try
             dt = _DentalOrderingBLL.LoadCatProcedures(hdnDentCatCode.Value.Trim)
             RptrDentalProcEntry.DataSource = dt
@@ -316,7 +316,7 @@ Partial Class EMR_DentalOrderingMaster
 
     Protected Sub btnView_ServerClick(sender As Object, e As EventArgs) Handles btnView.ServerClick
         Dim _DentalOrderingBLL As New DentalOrderingBLL()
-        Dim dt As New DataTable
+        Dim dt As DataTable
         ' Opening the list first clears the form, which discards unsaved entry and resets the
         ' mode.
         Clear()
